@@ -1,0 +1,15 @@
+namespace Net.Talnotra.FolderIconChanger.My {
+    using System.CodeDom.Compiler;
+    using System.ComponentModel;
+    using System.Diagnostics;
+    
+    
+    [GeneratedCode("MyTemplate", "10.0.0.0")]
+    [EditorBrowsable(EditorBrowsableState.Never)]
+    internal class MyComputer : global::Microsoft.VisualBasic.Devices.Computer {
+        [DebuggerHidden()]
+        [EditorBrowsable(EditorBrowsableState.Never)]
+        public MyComputer() {
+        }
+    }
+}
