@@ -35,8 +35,8 @@ Public Class IconFileInfo
     ''' </summary>
     Friend Shared Function FromKey(ByVal key As String) As IconFileInfo
         Dim separator As Integer = key.LastIndexOf(","c)
-        If separator < 0 Then Return New IconFileInfo(key.Trim(""""c), 0)
-        Return New IconFileInfo(key.Substring(0, separator).Trim(""""c), CInt(key.Substring(separator + 1)))
+        If separator < 0 Then Return New IconFileInfo(key, 0)
+        Return New IconFileInfo(key.Substring(0, separator), CInt(key.Substring(separator + 1)))
     End Function
 
     ''' <summary>

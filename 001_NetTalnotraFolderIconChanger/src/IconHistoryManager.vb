@@ -10,11 +10,7 @@ Public Class IconHistoryManager
     Private ReadOnly bitmapCache As New Dictionary(Of String, IntPtr)(StringComparer.OrdinalIgnoreCase)
 
     Public Sub New()
-        Try
-            Me.history.Load()
-        Catch ex As Exception
-            Logger.WriteLog("アイコンの履歴を読み込めませんでした。" + ex.Message)
-        End Try
+        Me.history.Load()
     End Sub
 
     ''' <summary>
