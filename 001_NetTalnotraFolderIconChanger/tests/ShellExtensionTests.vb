@@ -85,6 +85,7 @@ Public Class ShellExtensionTests
         Dim folder As String = NewFolder()
         Dim menu As IContextMenu = OpenMenu(folder)
 
+        Environment.SetEnvironmentVariable("PICKICONDLG", Nothing)
         Explorer.Invoke(menu, 1)
         Assert.False(File.Exists(Path.Combine(folder, "desktop.ini")))
 

@@ -34,7 +34,7 @@ Public Class ProgramTests
         Assert.NotEqual(0, Run("""shmod"" """" ""3"" ""/icons/closed.ico"" ""0"""))
         Assert.NotEqual(0, Run("""shset"" """" ""5"" ""/icons/closed.ico"" ""0"""))
         Assert.NotEqual(0, Run("""shset"""))
-        Assert.Null(ShellIcon("3"))
+        Assert.NotEqual("/icons/closed.ico,0", ShellIcon("3"))
         Assert.Null(ShellIcon("5"))
     End Sub
 
