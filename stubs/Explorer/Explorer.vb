@@ -26,6 +26,8 @@ Public Module Explorer
         Dim hMenu As IntPtr = Win32Helpers.CreatePopupMenu()
         menu.QueryContextMenu(hMenu, 0, FirstCommandId, FirstCommandId + 100, CMF.CMF_NORMAL)
         Console.Write(DescribeMenu(hMenu, ""))
+        ' Without a menu there is nothing to choose.
+        If GetMenuItemCount(hMenu) = 0 Then Return
         Console.WriteLine("help: " & HelpText(menu, offset))
         Invoke(menu, offset)
     End Sub
