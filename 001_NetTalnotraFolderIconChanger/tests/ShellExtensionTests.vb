@@ -56,6 +56,13 @@ Public Class ShellExtensionTests
             Assert.True(New DirectoryInfo(folder).Attributes.HasFlag(FileAttributes.ReadOnly))
         Next
         Assert.EndsWith("UserFolder Mat Red BlueTag.ico", New IconHistoryManager().GetIconInfoHistory()(0).IconFileName)
+        ' Under another set the preset is a recent icon, loaded by the path the code joins.
+        My.Settings.MenuIconSetNumber = 3
+        Try
+            Assert.Contains("    [21] &1 赤 のフォルダアイコン [bitmap]" & vbLf, ShowMenu(Explorer.Initialize({NewFolder()})))
+        Finally
+            My.Settings.MenuIconSetNumber = 1
+        End Try
     End Sub
 
     <Fact>

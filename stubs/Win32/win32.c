@@ -165,6 +165,7 @@ static void *load_icon(const char *file)
     uint16_t wide[4096];
     void *bitmap = NULL;
     utf8_to_utf16((const unsigned char *)file, wide, 4096);
+    for (uint16_t *c = wide; *c; c++) if (*c == '\\') *c = '/'; /* Windows takes either separator */
     return create(wide, &bitmap) == 0 ? bitmap : NULL;
 }
 
