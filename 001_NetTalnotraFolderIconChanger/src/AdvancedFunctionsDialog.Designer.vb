@@ -6,6 +6,11 @@ Partial Class AdvancedFunctionsDialog
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            If disposing Then
+                For Each item As IconListItem In Me.ListBoxFolderIcons.Items
+                    If item.IconObj IsNot Nothing Then item.IconObj.Dispose()
+                Next
+            End If
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If

@@ -120,12 +120,16 @@ Public Class AdvancedFunctionsDialog
         e.DrawFocusRectangle()
 
         If item.IsCustomized = True AndAlso item.IconObj IsNot Nothing AndAlso item.IconObjOnlyLargeOrSmall IsNot Nothing Then
-            e.Graphics.DrawImage(item.IconObjOnlyLargeOrSmall.ToBitmap, 2, itemTopY, 32, 32)
+            Using bitmap As System.Drawing.Bitmap = item.IconObjOnlyLargeOrSmall.ToBitmap
+                e.Graphics.DrawImage(bitmap, 2, itemTopY, 32, 32)
+            End Using
         End If
 
         ' The caption is centred vertically. With a font height of 18, it is placed at itemTopY +
         ' (34 - 18) / 2 = itemTopY + 8.
-        e.Graphics.DrawString(item.ItemCaption.ToString, Me.ListBoxFolderIcons.Font, New System.Drawing.SolidBrush(e.ForeColor), 40, itemTopY + (Me.ListBoxFolderIcons.ItemHeight - e.Font.GetHeight) / 2)
+        Using brush As New System.Drawing.SolidBrush(e.ForeColor)
+            e.Graphics.DrawString(item.ItemCaption.ToString, Me.ListBoxFolderIcons.Font, brush, 40, itemTopY + (Me.ListBoxFolderIcons.ItemHeight - e.Font.GetHeight) / 2)
+        End Using
     End Sub
 
     Private Sub ListBoxFolderIcons_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBoxFolderIcons.SelectedIndexChanged
@@ -208,6 +212,7 @@ Public Class AdvancedFunctionsDialog
                         Else
                             MsgBox("エラーコード：" & proc.ExitCode, MsgBoxStyle.Exclamation, "エラー")
                         End If
+                        proc.Dispose()
                     Catch ex As Exception
                         MsgBox(ex.Message, MsgBoxStyle.Exclamation, "中止")
                         ' If the helper cannot be started, the icon dialog opens again so the user
@@ -257,6 +262,7 @@ Public Class AdvancedFunctionsDialog
                 Else
                     MsgBox("エラーコード：" & proc.ExitCode, MsgBoxStyle.Exclamation, "エラー")
                 End If
+                proc.Dispose()
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation, "中止")
                 Exit Sub

@@ -439,6 +439,7 @@ Public Class FolderContextMenuManager
                     Dim advancedFunctionsForm = New AdvancedFunctionsDialog(targetDirInfoList)
                     Application.EnableVisualStyles()
                     advancedFunctionsForm.ShowDialog()
+                    advancedFunctionsForm.Dispose()
 
                 Case 6
                     System.Diagnostics.Process.Start("http://help.example/foldericonchanger")
@@ -868,8 +869,9 @@ Public Class FolderContextMenuManager
             If iconFileInfo.BitmapHandle = IntPtr.Zero Then
                 Try
                     If File.Exists(iconFileInfo.IconFileName) Then
-                        Dim icon As Icon = New Icon(iconFileInfo.IconFileName, 24, 24)
-                        iconFileInfo.BitmapHandle = IconUtil.GetHbitmapFromIcon(icon)
+                        Using icon As Icon = New Icon(iconFileInfo.IconFileName, 24, 24)
+                            iconFileInfo.BitmapHandle = IconUtil.GetHbitmapFromIcon(icon)
+                        End Using
                     End If
                 Catch ex As Exception
                     Logger.WriteLog("メニューフォルダアイコンのBITMAPハンドルの初期化に失敗しました。" + ex.ToString())

@@ -61,12 +61,13 @@ namespace Net.Talnotra.FolderIconChanger
                 string args ="/register \"" + TargetAssemblyName + "\"";
                 // Process.Start can return null when no new process is started; a null here
                 // surfaces as an exception that the catch below rewraps as a registration failure.
-                Process proc = Process.Start(comRegFullPath, args);
-                // ComRegister.exe の終了まで待つ
-                proc.WaitForExit();
-                // ComRegister.exe の終了コードをチェック
-                if (proc.ExitCode < 0) {
-                    throw new System.NotSupportedException("ComRegister.exe が無事に終了しませんでした。");
+                using (Process proc = Process.Start(comRegFullPath, args)) {
+                    // ComRegister.exe の終了まで待つ
+                    proc.WaitForExit();
+                    // ComRegister.exe の終了コードをチェック
+                    if (proc.ExitCode < 0) {
+                        throw new System.NotSupportedException("ComRegister.exe が無事に終了しませんでした。");
+                    }
                 }
 
             }
@@ -95,12 +96,13 @@ namespace Net.Talnotra.FolderIconChanger
                 }
                 // ComRegister.exe の起動
                 string args = "/unregister \"" + TargetAssemblyName + "\"";
-                Process proc = Process.Start(comRegFullPath, args);
-                // ComRegister.exe の終了まで待つ
-                proc.WaitForExit();
-                // ComRegister.exe の終了コードをチェック
-                if (proc.ExitCode < 0) {
-                    throw new System.NotSupportedException("ComRegister.exe が無事に終了しませんでした。");
+                using (Process proc = Process.Start(comRegFullPath, args)) {
+                    // ComRegister.exe の終了まで待つ
+                    proc.WaitForExit();
+                    // ComRegister.exe の終了コードをチェック
+                    if (proc.ExitCode < 0) {
+                        throw new System.NotSupportedException("ComRegister.exe が無事に終了しませんでした。");
+                    }
                 }
 
             }

@@ -51,7 +51,7 @@ Public Class Win32Api
         Public Shared Sub SHChangeNotifyAll()
             ' With SHCNF_IDLIST both items are passed as Nothing, which marshals as
             ' IntPtr.Zero.
-            SHChangeNotify(WEventsId.SHCNE_ALLEVENTS, UFlags.SHCNF_IDLIST, Nothing, Nothing)
+            SHChangeNotify(WEventsId.SHCNE_ASSOCCHANGED, UFlags.SHCNF_IDLIST, Nothing, Nothing)
         End Sub
 
 
