@@ -128,7 +128,7 @@ Public Class AdvancedFunctionsDialog
         ' The caption is centred vertically. With a font height of 18, it is placed at itemTopY +
         ' (34 - 18) / 2 = itemTopY + 8.
         Using brush As New System.Drawing.SolidBrush(e.ForeColor)
-            e.Graphics.DrawString(item.ItemCaption.ToString, Me.ListBoxFolderIcons.Font, brush, 40, itemTopY + (Me.ListBoxFolderIcons.ItemHeight - e.Font.GetHeight) / 2)
+            e.Graphics.DrawString(item.ItemCaption, Me.ListBoxFolderIcons.Font, brush, 40, itemTopY + (Me.ListBoxFolderIcons.ItemHeight - e.Font.GetHeight) / 2)
         End Using
     End Sub
 

@@ -124,18 +124,12 @@ Public Class FolderContextMenuManager
     Private Shared ReadOnly Property MenuColorString() As String
         Get
             Dim color As System.Drawing.Color = System.Drawing.SystemColors.Menu
-            Dim colorBlue As Byte
-            Dim colorGreen As Byte
-            Dim colorRed As Byte
-            colorRed = color.R
-            colorGreen = color.G
-            colorBlue = color.B
             ' The menu background is formatted as zero-padded decimal "R-G-B"; for example,
             ' RGB(240, 240, 240) gives "240-240-240". The string is only compared to detect a
             ' color change.
-            Return colorRed.ToString("000") _
-                & "-" & colorGreen.ToString("000") _
-                & "-" & colorBlue.ToString("000")
+            Return color.R.ToString("000") _
+                & "-" & color.G.ToString("000") _
+                & "-" & color.B.ToString("000")
         End Get
     End Property
 
@@ -515,23 +509,21 @@ Public Class FolderContextMenuManager
         End Try
     End Sub
 
-    Private Shared Function GetSelectedFolderList(ByVal m_hDrop As IntPtr, ByVal uFlags As CMF) As List(Of DirectoryInfo)
+    Private Shared Function GetSelectedFolderList(ByVal hDrop As IntPtr, ByVal uFlags As CMF) As List(Of DirectoryInfo)
         Dim dirInfoList As New List(Of DirectoryInfo)
 
-        If m_hDrop = IntPtr.Zero Then
+        If hDrop = IntPtr.Zero Then
             Return dirInfoList
         End If
 
-        ' Flag 1 is CMF_DEFAULTONLY, which asks only for a default verb, and this handler supplies
-        ' none.
-        If (uFlags And 1) <> 0 Then
+        ' CMF_DEFAULTONLY asks only for a default verb, and this handler supplies none.
+        If (uFlags And CMF.CMF_DEFAULTONLY) <> 0 Then
             Logger.WriteLog("DEFAULTONLYなので抜けます")
             Return dirInfoList
         End If
 
-        ' Flag 2 is CMF_VERBSONLY, which is used for shortcut menus, and no folder items are
-        ' offered there.
-        If (uFlags And 2) <> 0 Then
+        ' CMF_VERBSONLY is used for shortcut menus, and no folder items are offered there.
+        If (uFlags And CMF.CMF_VERBSONLY) <> 0 Then
             Logger.WriteLog("ショートカットから")
             Return dirInfoList
         End If
@@ -541,7 +533,7 @@ Public Class FolderContextMenuManager
         If System.Environment.OSVersion.Version >= New System.Version(6, 1, 0, 0) Then
             ' Throwing here instead of returning an empty list makes QueryContextMenu fail, so no
             ' menu is built at all.
-            If (uFlags And &H800) <> 0 Then
+            If (uFlags And CMF.CMF_OPTIMIZEFORINVOKE) <> 0 Then
                 Logger.WriteLog("uFlags=CMF_OPTIMIZEFORINVOKE なのでメニュー作成しません。")
                 Throw New Exception("uFlags=CMF_OPTIMIZEFORINVOKE なのでメニュー作成しません。")
             End If
@@ -549,13 +541,13 @@ Public Class FolderContextMenuManager
 
         If (uFlags And &HF) = 0 Then
             Logger.WriteLog("右ボタンドラッグから")
-        ElseIf (uFlags And 4) <> 0 Then
+        ElseIf (uFlags And CMF.CMF_EXPLORE) <> 0 Then
             Logger.WriteLog("エクスプローラから")
         End If
 
         ' Passing index UInteger.MaxValue makes DragQueryFile return the number of dropped items
         ' instead of copying a name.
-        Dim countSelected As UInteger = Win32Helpers.DragQueryFile(m_hDrop, UInteger.MaxValue, Nothing, 0)
+        Dim countSelected As UInteger = Win32Helpers.DragQueryFile(hDrop, UInteger.MaxValue, Nothing, 0)
         Logger.WriteLog("countSelected=" + countSelected.ToString())
 
         If countSelected < 1 Then
@@ -569,7 +561,7 @@ Public Class FolderContextMenuManager
 
                 Dim sb As New StringBuilder(1024)
                 ' Items are indexed from zero, hence i - 1.
-                Win32Helpers.DragQueryFile(m_hDrop, i - 1, sb, (sb.Capacity + 1))
+                Win32Helpers.DragQueryFile(hDrop, i - 1, sb, (sb.Capacity + 1))
                 Dim selectedName As String = sb.ToString()
                 Logger.WriteLog(i.ToString("00") + " selectedName=" + selectedName)
                 Dim selectedFolder As New DirectoryInfo(selectedName)

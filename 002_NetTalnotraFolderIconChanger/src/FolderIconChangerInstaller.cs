@@ -109,7 +109,7 @@ namespace Net.Talnotra.FolderIconChanger
 
             catch (Exception)
             {
-                //マネージレジストリへの登録の解除を無視する // Disregard the cancellation for registration to the managed registry
+                //マネージレジストリへの登録の解除を無視する
 
             }
         }

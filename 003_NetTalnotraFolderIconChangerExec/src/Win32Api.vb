@@ -15,14 +15,14 @@ Public Class Win32Api
             SHCNE_DELETE = &H4
             SHCNE_DRIVEADD = &H100
             SHCNE_DRIVEADDGUI = &H10000
-            SHCNE_DEIVERMOVED = &H80
+            SHCNE_DRIVEREMOVED = &H80
             SHCNE_EXTENDED_EVENT = &H80000
             SHCNE_FREESPACE = &H40000
             SHCNE_MEDIAINSERTED = &H20
             SHCNE_MEDIAREMOVED = &H40
             SHCNE_MKDIR = &H8
             SHCNE_NETSHARE = &H200
-            SHCNE_NETNETUNSHARE = &H400
+            SHCNE_NETUNSHARE = &H400
             SHCNE_RENAMEFOLDER = &H20000
             SHCNE_RENAMEITEM = &H1
             SHCNE_RMDIR = &H10
